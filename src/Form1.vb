@@ -17,6 +17,7 @@ Public Class Form1
     Public pSearch As String
     Public pRxDb As Single
     Public pTxDb As Single
+    Public pID As Integer
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'MySQLへ接続 ----------------------------------
