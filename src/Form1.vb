@@ -88,6 +88,7 @@ Public Class Form1
         For i = 0 To csv_line.Count - 1
             If csv_line(i).Contains("N0CALL") Then
                 j = 0
+                ReDim csv_cell(10)
                 ' Fields are separated by runs of spaces; empty pieces are skipped so only real
                 ' fields fill csv_cell.
                 sdata = csv_line(i).ToString.Split(" ")
@@ -232,6 +233,7 @@ Public Class Form1
         End If
 
         dt = sql_result_return(sql)
+        DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGridView1.DataSource = dt
         RowsCount = dt.Rows.Count
         SetGridView(RowsCount)
@@ -297,6 +299,7 @@ Public Class Form1
         Next
         sql = "SELECT * FROM `hamlog2` WHERE 1  Order by `CallSign`"
         dt = sql_result_return(sql)
+        DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGridView1.DataSource = dt
         Dim RowsCount As Integer = dt.Rows.Count
         SetGridView2(RowsCount)
@@ -358,6 +361,8 @@ Public Class Form1
         ' before its 73.
         sql = "SELECT * FROM `hamlog` WHERE `call_sign` LIKE '" & SqlEscape(cs) & "' Order by `id`"
         cslog = sql_result_return(sql)
+        pRxDb = 0
+        pTxDb = 0
 
         For i = 0 To cslog.Rows.Count - 1
             pID = cslog.Rows(i).Item(0)
