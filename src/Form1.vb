@@ -93,9 +93,8 @@ Public Class Form1
                 ' fields fill csv_cell.
                 sdata = csv_line(i).ToString.Split(" ")
                 For k As Integer = 0 To sdata.Count - 1
-                    If sdata(k).Length > 0 Then
-                        ' csv_cell holds 11 fields, so a line with more non-empty fields throws
-                        ' IndexOutOfRangeException.
+                    If sdata(k).Length > 0 And j < csv_cell.Length Then
+                        ' csv_cell holds 11 fields; fields after the 11th are not stored.
                         csv_cell(j) = sdata(k)
                         j = j + 1
                     End If
@@ -377,8 +376,8 @@ Public Class Form1
             ' Rx rows carry the received report as a plain number, such as "-12" giving -12.
             If pTxRx = "Rx" And InStr(pAct1, "73") = 0 And IsNumeric(pAct1) Then
                 pRxDb = Single.Parse(pAct1)
-            ElseIf pTxRx = "Tx" And InStr(pAct1, "73") = 0 And IsNumeric(Mid(pAct1, 2, Len(pAct1) - 1)) Then
-                pTxDb = Single.Parse(Mid(pAct1, 2, Len(pAct1) - 1))
+            ElseIf pTxRx = "Tx" And InStr(pAct1, "73") = 0 And IsNumeric(Mid(pAct1, 2)) Then
+                pTxDb = Single.Parse(Mid(pAct1, 2))
             End If
             ' Only rows up to and including the first one containing 73 are used for the card.
             If InStr(pAct1, "73") > 0 Then
@@ -393,7 +392,7 @@ Public Class Form1
         End If
 
         sql = "INSERT INTO `hamlog2` (`id`, `CallSign`, `LogDate`, `Band`, `RxDb`, `TxDb`, `FT8`, `Note`) VALUES ("
-        sql = sql & "NULL,'" & SqlEscape(pCallSign) & "','" & SqlEscape(pLogDate) & "', '" & CStr(pBand) & "', '" & CStr(pTxDb) & "','" & CStr(pRxDb) & "','" & SqlEscape(pFt8) & "','');"
+        sql = sql & "NULL,'" & SqlEscape(pCallSign) & "','" & SqlEscape(pLogDate) & "', '" & CStr(pBand) & "', '" & CStr(pRxDb) & "','" & CStr(pTxDb) & "','" & SqlEscape(pFt8) & "','');"
         sql_result_no(sql)
 
 

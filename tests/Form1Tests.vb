@@ -9,7 +9,7 @@ Public Class Form1Tests
         "230501_120000     7.074 Rx FT8     -7  0.1 1000 N0CALL K1XYZ -07",
         "230501_120015     7.074 Rx FT8     -6  0.1 1000 N0CALL K1XYZ RR73",
         "230501_120030     7.074 Tx FT8      0  0.0 1000 K1XYZ N0CALL 73",
-        "230501_120100    14.074 Tx FT8      0  0.0 1500 JA1ABC N0CALL PM85",
+        "230501_120100    14.074 Tx FT8      0  0.0 1500 JA1ABC N0CALL",
         "230501_120115    14.074 Rx FT8    -12  0.2 1200 N0CALL JA1ABC -12",
         "230501_120130    14.074 Tx FT8      0  0.0 1500 JA1ABC N0CALL R-08",
         "230501_120145    14.074 Tx FT8      0  0.0 1500 JA1ABC N0CALL 73",
@@ -79,10 +79,11 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job2_LogImport_Errors_NonNumericFieldStopsAndShorterLineLeavesAct2Empty()
+    Public Sub Job2_LogImport_Errors_NonNumericFieldStopsLongerLineKeepsElevenFieldsShorterLineLeavesAct2Empty()
         Using form = Imported({"230501_115930     7.074 Tx FT8      0  0.0 1000 CQ DX N0CALL PM85",
+                               "230501_115945     7.074 Rx FT8     -6  0.1 1000 N0CALL K1XYZ R 2A EMA",
                                "230501_120000     7.074 Rx FT8     -7  0.1 1000 N0CALL K1XYZ -07"})
-            Assert.Equal({"N0CALL|PM85", "-07|"}, Rows("SELECT `act1`, `act2` FROM `hamlog` ORDER BY `id`"))
+            Assert.Equal({"N0CALL|PM85", "R|2A", "-07|"}, Rows("SELECT `act1`, `act2` FROM `hamlog` ORDER BY `id`"))
             File.WriteAllLines(LogPath, {Log(2), Log(3).Replace("-6 ", "x6 ")})
             Assert.Throws(Of FormatException)(Sub() Press(form, form.Button4))
             Assert.Equal({"1|K1XYZ"}, Rows("SELECT `id`, `call_sign` FROM `hamlog`"))
@@ -138,7 +139,7 @@ Public Class Form1Tests
             Assert.Equal(1, Press(form, form.Button5))
             Assert.Equal("No CallSign 日付 周波数 RxDB TxDB FT8 備考", Headers(form))
             Assert.Equal({"JA1ABC", "K1XYZ"}, Column(form, 1))
-            Assert.Equal({"JA1ABC|-8|-12", "K1XYZ|0|-7"}, Rows("SELECT `CallSign`, `RxDb`, `TxDb` FROM `hamlog2` ORDER BY `id`"))
+            Assert.Equal({"JA1ABC|-12|-8", "K1XYZ|-7|0"}, Rows("SELECT `CallSign`, `RxDb`, `TxDb` FROM `hamlog2` ORDER BY `id`"))
         End Using
     End Sub
 
