@@ -61,11 +61,11 @@ Public Class Form1
         Dim id As Integer = 0
         Dim sdata() As String
 
-        Dim str_line As String = "C:\Users\hamuser\AppData\Local\WSJT-X\ALL.TXT"
+        Dim log_path As String = "C:\Users\hamuser\AppData\Local\WSJT-X\ALL.TXT"
 
         ' The whole matching log is read into memory first, so the file is closed before any
         ' database writes.
-        Using sr As New StreamReader(str_line, System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Using sr As New StreamReader(log_path, System.Text.Encoding.GetEncoding("Shift_JIS"))
             buff = sr.ReadLine()
             Do While Not buff Is Nothing
                 ' Only lines containing the own callsign are kept. The same text is tested in
@@ -181,7 +181,7 @@ Public Class Form1
         '-----------------------------------------------
         Dim buff As String
         Dim parse As String()
-        Dim t0 As String
+        Dim sql As String
         Dim CallSign As String
 
 
@@ -201,11 +201,11 @@ Public Class Form1
             CallSign = pCall
         End If
 
-        t0 = "INSERT INTO `hamlog` (`id`, `LogDate`, `band`, `TxRx`, `ft8`, `db`, `dt`, `freq`, `call`, `from`, `act1`, `act2`, `call_sign`) "
-        t0 = t0 & "VALUES (id, '" & jst.ToString & "', '" & pBand.ToString & "', '" & SqlEscape(pTxRx) & "', '" & SqlEscape(pFt8) & "', '" & pDb.ToString & "', '" & pDt.ToString
-        t0 = t0 & "', '" & pFreq.ToString & "', '" & SqlEscape(pCall) & "', '" & SqlEscape(pFrom) & "', '" & SqlEscape(pAct1) & "', '" & SqlEscape(pAct2) & "', '" & SqlEscape(CallSign) & "');"
+        sql = "INSERT INTO `hamlog` (`id`, `LogDate`, `band`, `TxRx`, `ft8`, `db`, `dt`, `freq`, `call`, `from`, `act1`, `act2`, `call_sign`) "
+        sql = sql & "VALUES (id, '" & jst.ToString & "', '" & pBand.ToString & "', '" & SqlEscape(pTxRx) & "', '" & SqlEscape(pFt8) & "', '" & pDb.ToString & "', '" & pDt.ToString
+        sql = sql & "', '" & pFreq.ToString & "', '" & SqlEscape(pCall) & "', '" & SqlEscape(pFrom) & "', '" & SqlEscape(pAct1) & "', '" & SqlEscape(pAct2) & "', '" & SqlEscape(CallSign) & "');"
 
-        sql_result_no(t0)
+        sql_result_no(sql)
 
     End Sub
 
