@@ -212,7 +212,6 @@ Public Class Form1
     Public Sub GetSql(ByRef mode As Integer)
         Dim sql As String = ""
         Dim dt As DataTable
-        Dim RowsCount As Integer
         Dim CallTmp As String
 
         CallTmp = TextBox1.Text.ToUpper()
@@ -234,26 +233,21 @@ Public Class Form1
         dt = sql_result_return(sql)
         DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGridView1.DataSource = dt
-        RowsCount = dt.Rows.Count
-        SetGridView(RowsCount)
+        SetGridView(dt.Rows.Count)
     End Sub
 
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim mode As Integer = 1
-
-        GetSql(mode)
+        GetSql(1)
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim mode As Integer = 2
-        GetSql(mode)
+        GetSql(2)
 
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        Dim mode As Integer = 3
-        GetSql(mode)
+        GetSql(3)
     End Sub
 
     Private Sub DataGridView1_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick
@@ -261,7 +255,6 @@ Public Class Form1
         Dim rowIndex As Integer = e.RowIndex
         Dim iCall As String
         Dim iFrom As String
-        Dim mode As Integer
 
         ' Columns 8 and 9 are Call and De in the hamlog layout. The one that is not the own
         ' station becomes the search key.
@@ -274,8 +267,7 @@ Public Class Form1
             Else
                 pSearch = iFrom
             End If
-            mode = 4
-            GetSql(mode)
+            GetSql(4)
         End If
     End Sub
 
@@ -300,8 +292,7 @@ Public Class Form1
         dt = sql_result_return(sql)
         DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGridView1.DataSource = dt
-        Dim RowsCount As Integer = dt.Rows.Count
-        SetGridView2(RowsCount)
+        SetGridView2(dt.Rows.Count)
 
     End Sub
 
@@ -392,7 +383,7 @@ Public Class Form1
         End If
 
         sql = "INSERT INTO `hamlog2` (`id`, `CallSign`, `LogDate`, `Band`, `RxDb`, `TxDb`, `FT8`, `Note`) VALUES ("
-        sql = sql & "NULL,'" & SqlEscape(pCallSign) & "','" & SqlEscape(pLogDate) & "', '" & CStr(pBand) & "', '" & CStr(pRxDb) & "','" & CStr(pTxDb) & "','" & SqlEscape(pFt8) & "','');"
+        sql = sql & "NULL,'" & SqlEscape(pCallSign) & "','" & SqlEscape(pLogDate) & "', '" & pBand & "', '" & pRxDb & "','" & pTxDb & "','" & SqlEscape(pFt8) & "','');"
         sql_result_no(sql)
 
 
